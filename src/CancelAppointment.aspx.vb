@@ -41,9 +41,9 @@ Partial Public Class CancelAppointment
                     DialAppointmentAtt = dialBll.GetAppoinmentDTO(Request.Item("AppSerial").Trim())
                     lblPatient.InnerText = IIf(DialAppointmentAtt.PT_NO.Trim.Length = 0, "", DialAppointmentAtt.PT_NO.Trim & " - ") & DialAppointmentAtt.DBC_PTNAME.Trim
                     lblAddress.InnerText = IIf(DialAppointmentAtt.DBC_PTADD1.Trim.Length = 0, "", DialAppointmentAtt.DBC_PTADD1.Trim)
-                    lblMobile.InnerHtml = DialAppointmentAtt.DBC_PTMOBILE.Trim
-                    lblNotes.InnerHtml = DialAppointmentAtt.DBC_RDNOTES.Trim
-                    lblAppDocName.InnerHtml = DialAppointmentAtt.EQ_NAME.Trim
+                    lblMobile.InnerText = DialAppointmentAtt.DBC_PTMOBILE.Trim
+                    lblNotes.InnerText = DialAppointmentAtt.DBC_RDNOTES.Trim
+                    lblAppDocName.InnerText = DialAppointmentAtt.EQ_NAME.Trim
                     lblAppDate.InnerHtml = DialAppointmentAtt.DBD_BOOKDATE.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
                     lblAppStartTime.InnerText = StartTime
                     lblAppEndTime.InnerText = DialAppointmentAtt.DBD_BOOKTOTIME.ToString("HH:mm", System.Globalization.CultureInfo.InvariantCulture)
@@ -73,7 +73,11 @@ Partial Public Class CancelAppointment
                 DialAppointmentAtt.DBC_REMARKS = txtCancelRemarks.Value.Trim
                 DialAppointmentAtt.UserCode = Session("UserCode")
                 bResult = dialBll.CancelAppoinmentShedule(DialAppointmentAtt)
-                RunScript("window.parent.$('#AppointmentDiv').dialog('close');")
+                If bResult Then
+                    RunScript("window.parent.$('#AppointmentDiv').dialog('close');")
+                Else
+                    ShowMessage("Failed to Cancel Appointment.")
+                End If
             Else
                 generic.RunScript(Me, "ShowError('Warning', 'Enter Reason for Cancellation')", False)
                 txtCancelRemarks.Focus()
@@ -88,7 +92,7 @@ Partial Public Class CancelAppointment
     End Sub
 
     Private Sub ShowMessage(ByVal sMessage As String, Optional bAutoHide As Boolean = True)
-        Dim sScript As String = "$('#divMessage').html('" + sMessage + "');$('#divMessage').show();"
+        Dim sScript As String = "$('#divMessage').html('" + HttpUtility.JavaScriptStringEncode(HttpUtility.HtmlEncode(sMessage)) + "');$('#divMessage').show();"
         If bAutoHide Then
             sScript = sScript + "$('#divMessage').delay(6000).fadeOut('slow');"
         End If

@@ -18,6 +18,9 @@ Public Class CancelAppointmentTests
         Assert.Equal("30 Minutes", ElementText(page, "lblAppDuration"))
         Assert.Equal(serial.ToString(), HiddenValue(page, "txtBK_SLNO"))
         Assert.Equal("Saved remark", ElementText(page, "txtCancelRemarks"))
+        ' Stored text shows as text, not as markup.
+        Dim notes = "Fistula on left arm <no BP cuff>"
+        Assert.Equal(notes, ElementText(SignIn(NewClient(), "U1", PageUrl(AddBooking("P106", "Asha Rao", "12 Hill Road", notes))), "lblNotes"))
     End Sub
 
     <Fact>

@@ -51,14 +51,15 @@ Public Module Site
     End Function
 
     ''' <summary>Adds a booking on machine T1 and returns its serial.</summary>
-    Public Function AddBooking(ByVal ptNo As String, ByVal name As String, ByVal address As String) As Long
+    Public Function AddBooking(ByVal ptNo As String, ByVal name As String, ByVal address As String, Optional ByVal notes As String = "Needs a wheelchair") As Long
         Using connection = Connect(), command As New NpgsqlCommand(
             "INSERT INTO EQUIPMENT VALUES ('T1', 'Test Machine 1') ON CONFLICT DO NOTHING;" &
             "INSERT INTO DIAL_BOOKING (PT_NO, DBC_PTNAME, DBC_PTADD1, DBC_PTMOBILE, DBC_RDNOTES, EQ_CODE, DBD_BOOKDATE, DBD_BOOKFRMTIME, DBD_BOOKTOTIME, DBC_REMARKS)" &
-            " VALUES (@PT, @NAME, @ADDRESS, '9876543210', 'Needs a wheelchair', 'T1', '2026-12-20', '2026-12-20 09:30', '2026-12-20 10:00', 'Saved remark') RETURNING DBN_SLNO", connection)
+            " VALUES (@PT, @NAME, @ADDRESS, '9876543210', @NOTES, 'T1', '2026-12-20', '2026-12-20 09:30', '2026-12-20 10:00', 'Saved remark') RETURNING DBN_SLNO", connection)
             command.Parameters.AddWithValue("PT", If(CObj(ptNo), DBNull.Value))
             command.Parameters.AddWithValue("NAME", name)
             command.Parameters.AddWithValue("ADDRESS", If(CObj(address), DBNull.Value))
+            command.Parameters.AddWithValue("NOTES", notes)
             Return command.ExecuteScalar()
         End Using
     End Function
