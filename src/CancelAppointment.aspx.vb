@@ -37,17 +37,16 @@ Partial Public Class CancelAppointment
                     Time = StartEndTime(1)
                     AppointmentTime = CType(Time, Long)
 
-                    DialAppointmentAtt = New DialAppoinment()
                     DialAppointmentAtt = dialBll.GetAppoinmentDTO(Request.Item("AppSerial").Trim())
                     lblPatient.InnerText = IIf(DialAppointmentAtt.PT_NO.Trim.Length = 0, "", DialAppointmentAtt.PT_NO.Trim & " - ") & DialAppointmentAtt.DBC_PTNAME.Trim
-                    lblAddress.InnerText = IIf(DialAppointmentAtt.DBC_PTADD1.Trim.Length = 0, "", DialAppointmentAtt.DBC_PTADD1.Trim)
+                    lblAddress.InnerText = DialAppointmentAtt.DBC_PTADD1.Trim
                     lblMobile.InnerText = DialAppointmentAtt.DBC_PTMOBILE.Trim
                     lblNotes.InnerText = DialAppointmentAtt.DBC_RDNOTES.Trim
                     lblAppDocName.InnerText = DialAppointmentAtt.EQ_NAME.Trim
                     lblAppDate.InnerHtml = DialAppointmentAtt.DBD_BOOKDATE.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
                     lblAppStartTime.InnerText = StartTime
                     lblAppEndTime.InnerText = DialAppointmentAtt.DBD_BOOKTOTIME.ToString("HH:mm", System.Globalization.CultureInfo.InvariantCulture)
-                    lblAppDuration.InnerHtml = DateDiff(DateInterval.Minute, DialAppointmentAtt.DBD_BOOKFRMTIME, DialAppointmentAtt.DBD_BOOKFRMTIME.AddMinutes(AppointmentTime)) & " " & "Minutes"
+                    lblAppDuration.InnerHtml = DateDiff(DateInterval.Minute, DialAppointmentAtt.DBD_BOOKFRMTIME, DialAppointmentAtt.DBD_BOOKFRMTIME.AddMinutes(AppointmentTime)) & " Minutes"
                     txtBK_SLNO.Value = DialAppointmentAtt.DBN_SLNO
                     txtCancelRemarks.Value = DialAppointmentAtt.DBC_REMARKS.Trim
                     txtCancelRemarks.Focus()
@@ -64,7 +63,7 @@ Partial Public Class CancelAppointment
         Try
 
             Dim dialBll As DialysisBLL = New DialysisBLL()
-            Dim DialAppointmentAtt As DialAppoinment = New DialAppoinment()
+            Dim DialAppointmentAtt As DialAppoinment
             Dim generic As New GenFunction
             If Not txtCancelRemarks.Value.Trim.Length = 0 Then
                 Dim bResult As Boolean = False
