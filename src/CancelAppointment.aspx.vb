@@ -26,16 +26,15 @@ Partial Public Class CancelAppointment
             Dim dialBll As DialysisBLL = New DialysisBLL()
             Dim DialAppointmentAtt As DialAppoinment
             Dim generic As New GenFunction
-            Dim Time As String, AppointmentTime As Long, StartTime As String
-            Dim StartEndTime As String()
+            Dim Time As String, SlotMinutes As Long, StartTime As String
+            Dim TimeParts As String()
             Try
                 If Not IsNothing(Request.Item("AppSerial")) Then
                     Time = Request.Item("Time").Trim()
 
-                    StartEndTime = Time.Split("-"c)
-                    StartTime = StartEndTime(0)
-                    Time = StartEndTime(1)
-                    AppointmentTime = CType(Time, Long)
+                    TimeParts = Time.Split("-"c)
+                    StartTime = TimeParts(0)
+                    SlotMinutes = CType(TimeParts(1), Long)
 
                     DialAppointmentAtt = dialBll.GetAppoinmentDTO(Request.Item("AppSerial").Trim())
                     lblPatient.InnerText = IIf(DialAppointmentAtt.PT_NO.Trim.Length = 0, "", DialAppointmentAtt.PT_NO.Trim & " - ") & DialAppointmentAtt.DBC_PTNAME.Trim
@@ -46,7 +45,7 @@ Partial Public Class CancelAppointment
                     lblAppDate.InnerHtml = DialAppointmentAtt.DBD_BOOKDATE.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
                     lblAppStartTime.InnerText = StartTime
                     lblAppEndTime.InnerText = DialAppointmentAtt.DBD_BOOKTOTIME.ToString("HH:mm", System.Globalization.CultureInfo.InvariantCulture)
-                    lblAppDuration.InnerHtml = DateDiff(DateInterval.Minute, DialAppointmentAtt.DBD_BOOKFRMTIME, DialAppointmentAtt.DBD_BOOKFRMTIME.AddMinutes(AppointmentTime)) & " Minutes"
+                    lblAppDuration.InnerHtml = DateDiff(DateInterval.Minute, DialAppointmentAtt.DBD_BOOKFRMTIME, DialAppointmentAtt.DBD_BOOKFRMTIME.AddMinutes(SlotMinutes)) & " Minutes"
                     txtBK_SLNO.Value = DialAppointmentAtt.DBN_SLNO
                     txtCancelRemarks.Value = DialAppointmentAtt.DBC_REMARKS.Trim
                     txtCancelRemarks.Focus()
